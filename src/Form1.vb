@@ -300,21 +300,21 @@ Public Class Form1
 
         iniStr7 = getIniFileString7(inipath, "fmcti", "chk_log")
         ' Only the value 1 enables an option. Any other value, including "default", disables it.
-        If (iniStr7 = 1) Then
+        If (iniStr7 = "1") Then
             chk_log = 1
         Else
             chk_log = 0
         End If
 
         iniStr8 = getIniFileString8(inipath, "fmcti", "chk_monitor")
-        If (iniStr8 = 1) Then
+        If (iniStr8 = "1") Then
             chk_monitor = 1
         Else
             chk_monitor = 0
         End If
 
         iniStr9 = getIniFileString9(inipath, "fmcti", "chk_w_topmost")
-        If (iniStr9 = 1) Then
+        If (iniStr9 = "1") Then
             chk_w_topmost = 1
         Else
             chk_w_topmost = 0

@@ -135,17 +135,17 @@ ByVal sesName As String, ByVal KeyName As String) As String
         If System.IO.File.Exists(inipath) Then
             'ファイルが存在した時の処理
             Dim chk_log As String = getIniFileString7(inipath, "fmcti", "chk_log")
-            If chk_log = 1 Then
+            If chk_log = "1" Then
                 CheckBox2.Checked = 1
             End If
 
             Dim chk_monitor As String = getIniFileString8(inipath, "fmcti", "chk_monitor")
-            If chk_monitor = 1 Then
+            If chk_monitor = "1" Then
                 CheckBox3.Checked = 1
             End If
 
             Dim chk_wtopmost As String = getIniFileString9(inipath, "fmcti", "chk_w_topmost")
-            If chk_wtopmost = 1 Then
+            If chk_wtopmost = "1" Then
                 CheckBox4.Checked = 1
                 ini_window = 1
             Else
