@@ -77,9 +77,13 @@ Public NotInheritable Class Desk
         Return main
     End Function
 
-    ''' <summary>Sends a caller-ID message from the adapter.</summary>
+    ''' <summary>
+    ''' Sends a caller-ID message from the adapter, and lets the windows run while it is read, so
+    ''' that the next one comes as a read of its own.
+    ''' </summary>
     Public Sub Ring(ByVal message As String)
         File.WriteAllText(Path.Combine(Folder, "adapter"), message + vbCrLf)
+        WaitFor(Function() False, 0.5)
     End Sub
 
     ''' <summary>Lets the windows run until the condition holds, at most the given time.</summary>

@@ -50,15 +50,18 @@ Public Class StartTests
     <Fact>
     Public Sub StartWithoutSettingsOpensTheSettingsDialog()
         Using desk As New Desk
-            desk.StartAdapter()
-            Dim opened As Boolean
-            desk.OnSettings = Sub(dialog) opened = True
+            Dim offered As String = Nothing
+            desk.OnSettings = Sub(dialog)
+                                  offered = dialog.ComboBox1.Text
+                                  dialog.ComboBox1.Text = "COM7"
+                              End Sub
             Dim main As fm_cti.Form1 = desk.Start()
 
-            Assert.Equal({"設定画面で初期設定を登録してください。"}, desk.Messages)
-            Assert.True(opened)
-            Assert.Contains("comno=COM9", desk.SavedSettings())
-            Assert.Equal("ポートOpen COM9", main.Label3.Text)
+            Assert.Equal("COM9", offered)
+            Assert.Equal({"設定画面で初期設定を登録してください。", "COM7のポートを開くことが出来ませんでした。"}, desk.Messages)
+            Assert.Contains("comno=COM7", desk.SavedSettings())
+            Assert.Equal("ポートClose COM7", main.Label3.Text)
+            Assert.Equal(Drawing.Color.Red, main.Label3.ForeColor)
         End Using
     End Sub
 

@@ -29,7 +29,9 @@ Namespace System.Management
                 nameLike = New Regex("^" + pattern + "$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             End If
 
-            For Each path As String In IO.Directory.GetFileSystemEntries(IO.Directory.GetCurrentDirectory(), "COM*")
+            Dim paths() As String = IO.Directory.GetFileSystemEntries(IO.Directory.GetCurrentDirectory(), "COM*")
+            Array.Sort(paths, StringComparer.Ordinal)
+            For Each path As String In paths
                 Dim port As String = IO.Path.GetFileName(path)
                 If Not Regex.IsMatch(port, "^COM[0-9]+$") Then
                     Continue For
