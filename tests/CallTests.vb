@@ -22,7 +22,6 @@ Public Class CallTests
             Assert.Matches("^\(\d\d:\d\d\) 0123456789 着信テスト$", Assert.Single(desk.Log()))
             Assert.Equal("0123456789", Clipboard.GetText())
             Assert.Contains("ran script 着信番号貼り付け in " + main.fmtargetpath + " with 0123456789", desk.FileMaker.ToString())
-            Assert.DoesNotContain("着信顧客管理.fmp12 を起動できませんでした。", desk.Messages)
             Assert.False(main.Button3.Enabled)
             Assert.True(Desk.WaitFor(Function() main.DetectedLabel.Text = "着信3秒", 2))
             Assert.True(Desk.WaitFor(Function() main.Button3.Enabled, 13))

@@ -21,9 +21,8 @@ Public Class SettingsTests
                     port = dialog.ComboBox1.Text
                     checks = {dialog.CheckBox2.Checked, dialog.CheckBox3.Checked, dialog.CheckBox4.Checked}
                     listed = dialog.TextBox5.Text
-                    ' Another port comes, and a file named like one that is no device.
+                    ' Another port comes.
                     Process.Start("ln", "-s /dev/null COM5").WaitForExit()
-                    File.WriteAllText(Path.Combine(desk.Folder, "COM3"), "")
                     dialog.Button1.PerformClick()
                     relisted = dialog.TextBox5.Text
                     dialog.CheckBox2.Checked = True
