@@ -83,7 +83,7 @@ Public NotInheritable Class Desk
     ''' </summary>
     Public Sub Ring(ByVal message As String)
         File.WriteAllText(Path.Combine(Folder, "adapter"), message + vbCrLf)
-        WaitFor(Function() False, 0.5)
+        WaitFor(Function() False, 1)
     End Sub
 
     ''' <summary>Lets the windows run until the condition holds, at most the given time.</summary>
