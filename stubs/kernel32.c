@@ -96,10 +96,8 @@ int GetPrivateProfileString(const char *app, const char *key, const char *def,
         }
     }
     n = strlen(found);
-    if (size <= 0)
-        n = 0;
-    else if ((int)n > size - 1)
-        n = size - 1;
+    if ((int)n > size - 1)
+        n = size > 0 ? size - 1 : 0;
     if (size > 0) {
         memcpy(buf, found, n);
         buf[n] = '\0';

@@ -12,14 +12,7 @@ End Module
 
 <System.Runtime.InteropServices.ProgId("FMPRO.Application")>
 Public Class Application
-    Private ReadOnly docs As New Documents
-
-    Public ReadOnly Property Documents() As Documents
-        Get
-            Return docs
-        End Get
-    End Property
-
+    Public ReadOnly Property Documents As New Documents
     Public Property Visible As Boolean
 End Class
 
