@@ -47,7 +47,7 @@ Public Class Form1
     ''' </summary>
     Private Function getIniFileString1(ByVal fileName As String, ByVal sesName As String, ByVal KeyName As String) As String
 
-        Dim retVal As New System.Text.StringBuilder
+        Dim retVal As New System.Text.StringBuilder(255)
 
         'iniファイルからデータを取得
         GetPrivateProfileString("fmcti", "comno", "default", retVal, 255, inipath)
@@ -58,7 +58,7 @@ Public Class Form1
 
     Private Function getIniFileString7(ByVal fileName As String, ByVal sesName As String, ByVal KeyName As String) As String
 
-        Dim retVal As New System.Text.StringBuilder
+        Dim retVal As New System.Text.StringBuilder(255)
 
         'iniファイルからデータを取得
         GetPrivateProfileString("fmcti", "chk_log", "default", retVal, 255, inipath)
@@ -69,7 +69,7 @@ Public Class Form1
 
     Private Function getIniFileString8(ByVal fileName As String, ByVal sesName As String, ByVal KeyName As String) As String
 
-        Dim retVal As New System.Text.StringBuilder
+        Dim retVal As New System.Text.StringBuilder(255)
 
         'iniファイルからデータを取得
         GetPrivateProfileString("fmcti", "chk_monitor", "default", retVal, 255, inipath)
@@ -80,7 +80,7 @@ Public Class Form1
 
     Private Function getIniFileString9(ByVal fileName As String, ByVal sesName As String, ByVal KeyName As String) As String
 
-        Dim retVal As New System.Text.StringBuilder
+        Dim retVal As New System.Text.StringBuilder(255)
 
         'iniファイルからデータを取得
         GetPrivateProfileString("fmcti", "chk_w_topmost", "default", retVal, 255, inipath)
@@ -91,7 +91,7 @@ Public Class Form1
 
     Private Function getIniFileString10(ByVal fileName As String, ByVal sesName As String, ByVal KeyName As String) As String
 
-        Dim retVal As New System.Text.StringBuilder
+        Dim retVal As New System.Text.StringBuilder(255)
 
         'iniファイルからデータを取得
         GetPrivateProfileString("fmcti", "w_left", "default", retVal, 255, inipath)
@@ -102,7 +102,7 @@ Public Class Form1
 
     Private Function getIniFileString11(ByVal fileName As String, ByVal sesName As String, ByVal KeyName As String) As String
 
-        Dim retVal As New System.Text.StringBuilder
+        Dim retVal As New System.Text.StringBuilder(255)
 
         'iniファイルからデータを取得
         GetPrivateProfileString("fmcti", "w_top", "default", retVal, 255, inipath)
@@ -223,14 +223,15 @@ Public Class Form1
     Private Sub SerialPort1_DataReceived(ByVal sender As System.Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort1.DataReceived
 
         ' DataReceived runs on a worker thread. The 100 ms wait lets more of the message arrive
-        ' before ReadExisting, and Invoke moves PrintData onto the UI thread.
+        ' before ReadExisting, and Invoke moves the window changes and PrintData onto the UI thread.
         System.Threading.Thread.Sleep(100)
-
-        Me.WindowState = FormWindowState.Normal
-        Me.Activate()
 
         ' Any read or invoke failure is swallowed, so that data is lost without notice.
         Try
+            Me.Invoke(New MethodInvoker(Sub()
+                                            Me.WindowState = FormWindowState.Normal
+                                            Me.Activate()
+                                        End Sub))
             Dim rowData As String = ""
             rowData = SerialPort1.ReadExisting()
             Dim myDelegate As DataDelegate = AddressOf PrintData

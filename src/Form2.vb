@@ -55,7 +55,7 @@ Public Class Form2
 
     Private Function getIniFileString1(ByVal fileName As String, _
         ByVal sesName As String, ByVal KeyName As String) As String
-        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder
+        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder(255)
         GetPrivateProfileString("fmcti", "comno", "default", strBuff, 255, inipath)
 
         Return strBuff.ToString
@@ -63,7 +63,7 @@ Public Class Form2
 
     Private Function getIniFileString7(ByVal fileName As String, _
 ByVal sesName As String, ByVal KeyName As String) As String
-        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder
+        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder(255)
         GetPrivateProfileString("fmcti", "chk_log", "default", strBuff, 255, inipath)
 
         Return strBuff.ToString
@@ -72,7 +72,7 @@ ByVal sesName As String, ByVal KeyName As String) As String
     ' monitor 
     Private Function getIniFileString8(ByVal fileName As String, _
 ByVal sesName As String, ByVal KeyName As String) As String
-        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder
+        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder(255)
         GetPrivateProfileString("fmcti", "chk_monitor", "default", strBuff, 255, inipath)
 
         Return strBuff.ToString
@@ -81,7 +81,7 @@ ByVal sesName As String, ByVal KeyName As String) As String
     ' topmost   
     Private Function getIniFileString9(ByVal fileName As String, _
 ByVal sesName As String, ByVal KeyName As String) As String
-        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder
+        Dim strBuff As System.Text.StringBuilder = New System.Text.StringBuilder(255)
         GetPrivateProfileString("fmcti", "chk_w_topmost", "default", strBuff, 255, inipath)
 
         Return strBuff.ToString
@@ -211,7 +211,10 @@ ByVal sesName As String, ByVal KeyName As String) As String
         For Each queryObject As ManagementObject In col
             Dim st As String = queryObject("Name").ToString
             TextBox5.AppendText(st & vbCrLf)
+            queryObject.Dispose()
         Next
+        col.Dispose()
+        searcher.Dispose()
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         refresh_port_select()

@@ -22,6 +22,8 @@ Public NotInheritable Class Desk
     Private adapter As Process
 
     Shared Sub New()
+        ' As under a debugger on Windows, a window touched off its own thread throws.
+        Control.CheckForIllegalCrossThreadCalls = True
         CommEvents.CommEvents.Watch()
     End Sub
 

@@ -4,7 +4,9 @@ Public Class SettingsTests
     Public Sub SettingsDialogShowsAndSavesTheChoices()
         Using desk As New Desk
             desk.StartAdapter()
-            desk.Settings("comno=COM9", "chk_log=0", "chk_monitor=1", "chk_w_topmost=1")
+            ' A port by its path, longer than a COM name; chk_log is missing.
+            Dim com9 As String = Path.Combine(desk.Folder, "COM9")
+            desk.Settings("comno=" + com9, "chk_monitor=1", "chk_w_topmost=1")
             Dim main As fm_cti.Form1 = desk.Start()
             Assert.True(main.TopMost)
 
@@ -32,20 +34,20 @@ Public Class SettingsTests
             main.Button1.PerformClick()
 
             Assert.True(hidden)
-            Assert.Equal("ポートClose COM9 Red", status)
+            Assert.Equal("ポートClose " + com9 + " Red", status)
             Assert.Equal({"着信顧客管理.fmp12", "user", "0000", "着信番号貼り付け"}, fields)
             Assert.True(fixedFields)
             Assert.Equal(Enumerable.Range(1, 15).Select(Function(n) "COM" & n), ports)
-            Assert.Equal("COM9", port)
+            Assert.Equal(com9, port)
             Assert.Equal({False, True, True}, checks)
             Assert.Equal("現在接続されているCOM番号リスト" + vbCrLf + "通信ポート (COM9)" + vbCrLf, listed)
             Assert.Equal("現在接続されているCOM番号リスト" + vbCrLf + "通信ポート (COM5)" + vbCrLf + "通信ポート (COM9)" + vbCrLf, relisted)
 
-            Assert.Equal({"[fmcti]", "comno=COM9", "chk_log=1", "chk_monitor=0", "chk_w_topmost=0"}, desk.SavedSettings())
+            Assert.Equal({"[fmcti]", "comno=" + com9, "chk_monitor=0", "chk_w_topmost=0", "chk_log=1"}, desk.SavedSettings())
             Assert.True(main.Visible)
             Assert.Equal({"1", "0", "0"}, {main.chk_log, main.chk_monitor, main.chk_w_topmost})
             Assert.False(main.TopMost)
-            Assert.Equal("ポートOpen COM9", main.Label3.Text)
+            Assert.Equal("ポートOpen " + com9, main.Label3.Text)
         End Using
     End Sub
 End Class
