@@ -88,7 +88,7 @@ ByVal sesName As String, ByVal KeyName As String) As String
     End Function
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         TextBox1.Text = "着信顧客管理.fmp12"
         TextBox2.Text = "user"
@@ -158,7 +158,7 @@ ByVal sesName As String, ByVal KeyName As String) As String
     End Sub
 
     '設定を初期設定ファイルに保存するときのコード
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Form2_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Dim blSuccess As String
         Dim blSuccess7 As String
         Dim blSuccess8 As String
