@@ -446,7 +446,7 @@ Public Class Form1
             Try
 
                 f1 = FmDB.Open(fmtargetpath, "admin", "0000")
-                f1.DoFMScript("着信番号貼り付け")
+                f1.DoFMScript(fmscript)
                 FileMaker.Visible = True
                 FmFile1 = FmDB.Active
                 Threading.Thread.Sleep(300)
@@ -468,7 +468,7 @@ Public Class Form1
                 Try
 
                     f2 = FmDB.Open(fmtargetpath, "sample", "0000")
-                    f2.DoFMScript("着信番号貼り付け")
+                    f2.DoFMScript(fmscript)
                     FileMaker.Visible = True
                     FmFile2 = FmDB.Active
                     Threading.Thread.Sleep(300)
@@ -487,8 +487,8 @@ Public Class Form1
                     Dim fm As FMPRO70Lib.Document
                     Try
                         'test用
-                        f = FmDB.Open(fmtargetpath, "user", "0000")
-                        f.DoFMScript("着信番号貼り付け")
+                        f = FmDB.Open(fmtargetpath, fmaccount, fmpassword)
+                        f.DoFMScript(fmscript)
                         FileMaker.Visible = True
                         fm = FmDB.Active
                         Threading.Thread.Sleep(300)
@@ -574,7 +574,7 @@ Public Class Form1
         End If
 
         My.Computer.Clipboard.Clear()
-        My.Computer.Clipboard.SetText("0123456789")
+        My.Computer.Clipboard.SetText(SearchString)
         System.Diagnostics.Process.Start(fmtargetpath)
         System.Threading.Thread.Sleep(300)
 
