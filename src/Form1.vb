@@ -171,8 +171,7 @@ Public Class Form1
             Exit Sub
         End If
 
-        Dim MyBox As DateTime = DateTime.Now
-        Dim ymd As String = MyBox.ToString("MM月dd日(ddd) HH時mm分着信")
+        Dim ymd As String = DateTime.Now.ToString("MM月dd日(ddd) HH時mm分着信")
         Dim rxlog As String
 
         Tx1.Text = ymd
@@ -232,8 +231,7 @@ Public Class Form1
                                             Me.WindowState = FormWindowState.Normal
                                             Me.Activate()
                                         End Sub))
-            Dim rowData As String = ""
-            rowData = SerialPort1.ReadExisting()
+            Dim rowData As String = SerialPort1.ReadExisting()
             Dim myDelegate As DataDelegate = AddressOf PrintData
             Me.Invoke(myDelegate, New Object() {rowData})
         Catch ex As Exception
@@ -333,9 +331,7 @@ Public Class Form1
 
     Sub Fm_load()
 
-        Dim length As Integer = fmfilename.Length
-
-        If (length = 0) Then
+        If (fmfilename.Length = 0) Then
             Exit Sub
         End If
 
@@ -393,8 +389,8 @@ Public Class Form1
         End If
 
         ' The position is saved here and read back by Form1_Load.
-        Dim l As String = WritePrivateProfileString("fmcti", "w_left", Me.Left, inipath)
-        Dim t As String = WritePrivateProfileString("fmcti", "w_top", Me.Top, inipath)
+        WritePrivateProfileString("fmcti", "w_left", Me.Left, inipath)
+        WritePrivateProfileString("fmcti", "w_top", Me.Top, inipath)
 
 
     End Sub
@@ -552,8 +548,7 @@ Public Class Form1
         Tx1Number.Text = SearchString
         Rx1.Text = "(テスト) " + SearchString + vbCrLf + Rx1.Text
 
-        Dim MyBox As DateTime = DateTime.Now
-        Dim ymd As String = MyBox.ToString("MM月dd日(ddd) HH時mm分着信")
+        Dim ymd As String = DateTime.Now.ToString("MM月dd日(ddd) HH時mm分着信")
         Dim rxlog As String
         Tx1.Text = ymd
 

@@ -159,10 +159,6 @@ ByVal sesName As String, ByVal KeyName As String) As String
 
     '設定を初期設定ファイルに保存するときのコード
     Private Sub Form2_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        Dim blSuccess As String
-        Dim blSuccess7 As String
-        Dim blSuccess8 As String
-        Dim blSuccess9 As String
         Dim chk1 As String
         Dim chk2 As String
         Dim chk3 As String
@@ -186,13 +182,13 @@ ByVal sesName As String, ByVal KeyName As String) As String
         End If
         ' Write values to the settings file in 
         ' the fmcti section.
-        blSuccess = WritePrivateProfileString("fmcti", _
+        WritePrivateProfileString("fmcti", _
             "comno", ComboBox1.Text, inipath)
-        blSuccess7 = WritePrivateProfileString("fmcti", _
+        WritePrivateProfileString("fmcti", _
             "chk_log", chk1, inipath)
-        blSuccess8 = WritePrivateProfileString("fmcti", _
+        WritePrivateProfileString("fmcti", _
         "chk_monitor", chk2, inipath)
-        blSuccess9 = WritePrivateProfileString("fmcti", _
+        WritePrivateProfileString("fmcti", _
         "chk_w_topmost", chk3, inipath)
 
     End Sub
